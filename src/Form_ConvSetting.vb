@@ -149,6 +149,9 @@ Public Class Form_ConvSetting
                     PB.SizeMode = PictureBoxSizeMode.AutoSize
 
                     PB.Image = Image.FromFile(AllInputFiles(5))
+                    ' Mono's AutoSize leaves a hidden box at its old size, so the image's size is
+                    ' set as well.
+                    PB.Size = PB.Image.Size
                     ' Fits the image into the 100x100 frame, centred on x 390 and y 59, the middle
                     ' of the box at 340,9. AutoSize just before makes Width and Height the image's
                     ' own pixel size. Example: 200x400 gives width 50 at left 365, top 9; 400x200
@@ -546,6 +549,7 @@ Public Class Form_ConvSetting
             PB.SizeMode = PictureBoxSizeMode.AutoSize
 
             PB.Image = Image.FromFile(dlg.FileName)
+            PB.Size = PB.Image.Size
             If PB.Height >= PB.Width Then
                 PB.SetBounds(390 - (PB.Width * 100 / PB.Height) / 2, 9, PB.Width * 100 / PB.Height, 100)
             Else
@@ -574,6 +578,7 @@ Public Class Form_ConvSetting
             PB.SizeMode = PictureBoxSizeMode.AutoSize
 
             PB.Image = Image.FromFile(e.Data.GetData(DataFormats.FileDrop)(0))
+            PB.Size = PB.Image.Size
             If PB.Height >= PB.Width Then
                 PB.SetBounds(390 - (PB.Width * 100 / PB.Height) / 2, 9, PB.Width * 100 / PB.Height, 100)
 
@@ -638,17 +643,13 @@ Public Class Form_ConvSetting
     End Sub
 
     Private Sub Btn_AttDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_AttDel.Click
-        Dim current As Integer = 0
         Dim max As Integer = Att_List.Items.Count - 1
 
-        ' The loop runs once per original item but advances the index only past a kept item,
-        ' because RemoveAt shifts later items down. Example: A, B, C with A and B selected: pass 1
-        ' removes A, pass 2 removes B (now at index 0), pass 3 keeps C.
-        For i As Integer = 0 To max
-            If Att_List.GetSelected(current) Then
-                Att_List.Items.RemoveAt(current)
-            Else
-                current += 1
+        ' The list is walked from its end, so a removal moves no item that is still to be checked;
+        ' Mono's ListBox does not shift the selection of the items after a removed one.
+        For i As Integer = max To 0 Step -1
+            If Att_List.GetSelected(i) Then
+                Att_List.Items.RemoveAt(i)
             End If
         Next
     End Sub

@@ -1615,6 +1615,12 @@ R100:
             Close()
         End If
 
+        ' All later paths assume Path ends in a backslash.
+        Path = Application.StartupPath
+        If Strings.Right(Path, 1) <> "\" Then
+            Path = Path & "\"
+        End If
+
         Try
             'システムログ削除
             System.IO.File.Delete(Path & "MKAConvSystem.log")
@@ -1624,11 +1630,6 @@ R100:
         Me.Text = "MKA変換機"
         ConvList.DisplayMember = "Key"
         ConvList.ValueMember = "Value"
-        ' All later paths assume Path ends in a backslash.
-        Path = Application.StartupPath
-        If Strings.Right(Path, 1) <> "\" Then
-            Path = Path & "\"
-        End If
     End Sub
 
     Private Sub ConvList_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ConvList.MouseDoubleClick
@@ -1650,17 +1651,13 @@ R100:
     End Sub
 
     Private Sub Btn_ListDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_ListDel.Click
-        Dim m As Integer
         Dim n As Integer
 
-        m = 0
-        For n = 0 To ConvList.Items.Count - 1
-            ' m stays put after a removal because the next item shifts into that index. The loop
-            ' runs once per original item.
-            If ConvList.GetSelected(m) = True Then
-                ConvList.Items.RemoveAt(m)
-            Else
-                m = m + 1
+        ' The list is walked from its end, so a removal moves no item that is still to be checked;
+        ' Mono's ListBox does not shift the selection of the items after a removed one.
+        For n = ConvList.Items.Count - 1 To 0 Step -1
+            If ConvList.GetSelected(n) = True Then
+                ConvList.Items.RemoveAt(n)
             End If
         Next
     End Sub
