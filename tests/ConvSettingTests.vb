@@ -2,22 +2,7 @@ Imports System.Drawing
 Imports MKAConv
 
 Public Class ConvSettingTests
-    Implements IDisposable
-
-    Private ReadOnly Folder As String = Ui.NewFolder()
-
-    Public Sub New()
-        MKAConv.My.Settings.Reset()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        IO.File.Delete(Path.Combine(Application.StartupPath, "MKAConvSystem.log"))
-        Directory.Delete(Folder, True)
-    End Sub
-
-    Private Function Cue(ByVal name As String, ByVal ParamArray lines() As String) As String
-        Return Ui.WriteFile(Folder, name, String.Join(vbCrLf, lines) & vbCrLf)
-    End Function
+    Inherits ProgramTest
 
     ''' <summary>
     ''' Opens file through FileOpen, the step ファイルを開く and a drop run for each file, and hands
@@ -184,20 +169,15 @@ Public Class ConvSettingTests
                    Dim folders As New List(Of String)
                    Using main As New Form_Main
                        main.Show()
-                       OpenFile(main, wav, Sub(d)
-                                               folders.Add(d.OutputFolder.Text)
-                                               d.Btn_Cancel.PerformClick()
-                                           End Sub)
+                       Dim showFolder = Sub() OpenFile(main, wav, Sub(d)
+                                                                      folders.Add(d.OutputFolder.Text)
+                                                                      d.Btn_Cancel.PerformClick()
+                                                                  End Sub)
+                       showFolder()
                        MKAConv.My.Settings.PrevOutPut = "/saved\"
-                       OpenFile(main, wav, Sub(d)
-                                               folders.Add(d.OutputFolder.Text)
-                                               d.Btn_Cancel.PerformClick()
-                                           End Sub)
+                       showFolder()
                        MKAConv.My.Settings.OutputOrg = True
-                       OpenFile(main, wav, Sub(d)
-                                               folders.Add(d.OutputFolder.Text)
-                                               d.Btn_Cancel.PerformClick()
-                                           End Sub)
+                       showFolder()
                    End Using
                    Assert.Equal({Folder & "\", "/saved\", Folder & "\"}, folders.ToArray())
                End Sub)

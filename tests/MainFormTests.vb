@@ -2,18 +2,7 @@ Imports MKAConv
 Imports Microsoft.Win32
 
 Public Class MainFormTests
-    Implements IDisposable
-
-    Private ReadOnly Folder As String = Ui.NewFolder()
-
-    Public Sub New()
-        MKAConv.My.Settings.Reset()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        IO.File.Delete(Path.Combine(Application.StartupPath, "MKAConvSystem.log"))
-        Directory.Delete(Folder, True)
-    End Sub
+    Inherits ProgramTest
 
     Private Shared Function Entry(ByVal input As String, ByVal output As String) As DictionaryEntry
         Return New DictionaryEntry(Path.GetFileName(output), input & "|" & output & "||" & output & "||Title|Artist|")

@@ -130,3 +130,26 @@ Module Ui
         Return file
     End Function
 End Module
+
+''' <summary>
+''' Each test starts from the default settings with a new folder of its own, and leaves no log in
+''' the program folder.
+''' </summary>
+Public MustInherit Class ProgramTest
+    Implements IDisposable
+
+    Protected ReadOnly Folder As String = Ui.NewFolder()
+
+    Public Sub New()
+        MKAConv.My.Settings.Reset()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.File.Delete(Path.Combine(Application.StartupPath, "MKAConvSystem.log"))
+        Directory.Delete(Folder, True)
+    End Sub
+
+    Protected Function Cue(ByVal name As String, ByVal ParamArray lines() As String) As String
+        Return Ui.WriteFile(Folder, name, String.Join(vbCrLf, lines) & vbCrLf)
+    End Function
+End Class
