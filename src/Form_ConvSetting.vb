@@ -18,13 +18,14 @@ Public Class Form_ConvSetting
         End If
 
         If JacketFile.Text <> "" Then
-            ' An empty jacket leaves the saved path unchanged, so a reset does not clear it.
-            My.Settings.PrevJacket = JacketFile.Text
+            ' The image's folder is saved for the jacket dialog; an empty jacket leaves it
+            ' unchanged, so a reset does not clear it.
+            My.Settings.PrevJacket = Path.GetDirectoryName(JacketFile.Text)
         End If
 
         If Att_List.Items.Count <> 0 Then
-            ' Only the last list entry is saved; the attachment dialog starts from it.
-            My.Settings.PrevAtt = Att_List.Items(Att_List.Items.Count - 1)
+            ' Only the last list entry's folder is saved; the attachment dialog starts there.
+            My.Settings.PrevAtt = Path.GetDirectoryName(Att_List.Items(Att_List.Items.Count - 1))
         End If
 
         My.Settings.PrevOutPut = OutputFolder.Text
@@ -445,7 +446,6 @@ Public Class Form_ConvSetting
 
     Public Sub ReadCue(ByVal input As String)
         Dim Path As String = System.IO.Path.GetDirectoryName(input)
-        Dim sr As System.IO.StreamReader
         Dim line As String
 
 
@@ -454,57 +454,57 @@ Public Class Form_ConvSetting
         End If
 
         ' Reads the sheet in the system ANSI code page.
-        sr = New System.IO.StreamReader(input, System.Text.Encoding.Default)
+        Using sr As New System.IO.StreamReader(input, System.Text.Encoding.Default)
 
-        Do Until sr.EndOfStream
-            line = sr.ReadLine
-            ' CDTEXTFILE lines also contain FILE followed by a quote, so they are excluded before
-            ' the FILE test.
-            If InStr(line, "CDTEXTFILE """) = 0 Then
-                If Not InStr(line, "FILE """) = 0 Then
-                    ' Only the first FILE entry is taken; InternalFile is not cleared first, so a
-                    ' value already present is kept.
-                    If InternalFile.Text = "" Then
-                        Dim CurrentPos As Integer
-                        Dim PrevPos As Integer
-                        ' Takes the text between the first and second double quote: for FILE "disc
-                        ' 1.flac" WAVE, PrevPos is 7, CurrentPos 18, and the result is disc
-                        ' 1.flac.
-                        PrevPos = InStr(line, """") + 1
-                        CurrentPos = InStr(PrevPos, line, """")
-                        InternalFile.Text = Mid(line, PrevPos, CurrentPos - PrevPos)
-                        ''ファイル名指定にフォルダが含まれていない場合は、以前指定ファイル名を前につける
-                        If Not System.IO.Path.IsPathRooted(InternalFile.Text) Then
-                            InternalFile.Text = Path & InternalFile.Text
+            Do Until sr.EndOfStream
+                line = sr.ReadLine
+                ' CDTEXTFILE lines also contain FILE followed by a quote, so they are excluded before
+                ' the FILE test.
+                If InStr(line, "CDTEXTFILE """) = 0 Then
+                    If Not InStr(line, "FILE """) = 0 Then
+                        ' Only the first FILE entry is taken; InternalFile is not cleared first, so a
+                        ' value already present is kept.
+                        If InternalFile.Text = "" Then
+                            Dim CurrentPos As Integer
+                            Dim PrevPos As Integer
+                            ' Takes the text between the first and second double quote: for FILE "disc
+                            ' 1.flac" WAVE, PrevPos is 7, CurrentPos 18, and the result is disc
+                            ' 1.flac.
+                            PrevPos = InStr(line, """") + 1
+                            CurrentPos = InStr(PrevPos, line, """")
+                            InternalFile.Text = Mid(line, PrevPos, CurrentPos - PrevPos)
+                            ''ファイル名指定にフォルダが含まれていない場合は、以前指定ファイル名を前につける
+                            If Not System.IO.Path.IsPathRooted(InternalFile.Text) Then
+                                InternalFile.Text = Path & InternalFile.Text
+                            End If
                         End If
                     End If
                 End If
-            End If
 
-            ' The first TITLE and PERFORMER lines win, since each field is filled only while
-            ' empty.
-            If Not InStr(line, "TITLE """) = 0 Then
-                If Title.Text = "" Then
-                    Dim CurrentPos As Integer
-                    Dim PrevPos As Integer
-                    PrevPos = InStr(line, """") + 1
-                    CurrentPos = InStr(PrevPos, line, """")
-                    Title.Text = Mid(line, PrevPos, CurrentPos - PrevPos)
+                ' The first TITLE and PERFORMER lines win, since each field is filled only while
+                ' empty.
+                If Not InStr(line, "TITLE """) = 0 Then
+                    If Title.Text = "" Then
+                        Dim CurrentPos As Integer
+                        Dim PrevPos As Integer
+                        PrevPos = InStr(line, """") + 1
+                        CurrentPos = InStr(PrevPos, line, """")
+                        Title.Text = Mid(line, PrevPos, CurrentPos - PrevPos)
+                    End If
                 End If
-            End If
 
-            If Not InStr(line, "PERFORMER """) = 0 Then
-                If Artist.Text = "" Then
-                    Dim CurrentPos As Integer
-                    Dim PrevPos As Integer
-                    PrevPos = InStr(line, """") + 1
-                    CurrentPos = InStr(PrevPos, line, """")
-                    Artist.Text = Mid(line, PrevPos, CurrentPos - PrevPos)
+                If Not InStr(line, "PERFORMER """) = 0 Then
+                    If Artist.Text = "" Then
+                        Dim CurrentPos As Integer
+                        Dim PrevPos As Integer
+                        PrevPos = InStr(line, """") + 1
+                        CurrentPos = InStr(PrevPos, line, """")
+                        Artist.Text = Mid(line, PrevPos, CurrentPos - PrevPos)
+                    End If
                 End If
-            End If
-        Loop
+            Loop
 
-        sr.Close()
+        End Using
 
         ' Checked after the whole sheet is read; with no FILE entry InternalFile stays empty and
         ' Load builds no format list.
@@ -548,6 +548,7 @@ Public Class Form_ConvSetting
             PB.Visible = False
             PB.SizeMode = PictureBoxSizeMode.AutoSize
 
+            If PB.Image IsNot Nothing Then PB.Image.Dispose()
             PB.Image = Image.FromFile(dlg.FileName)
             PB.Size = PB.Image.Size
             If PB.Height >= PB.Width Then
@@ -577,6 +578,7 @@ Public Class Form_ConvSetting
             PB.Visible = False
             PB.SizeMode = PictureBoxSizeMode.AutoSize
 
+            If PB.Image IsNot Nothing Then PB.Image.Dispose()
             PB.Image = Image.FromFile(e.Data.GetData(DataFormats.FileDrop)(0))
             PB.Size = PB.Image.Size
             If PB.Height >= PB.Width Then
@@ -662,9 +664,8 @@ Public Class Form_ConvSetting
         Dim files As String() = CType(e.Data.GetData("FileDrop", False), String())
         Dim i As Integer
         For i = 0 To files.Length - 1
-            ' An entry with no extension is taken as a folder and walked recursively; every other
-            ' entry is checked on its own.
-            If LCase(Path.GetExtension(files(i))) = "" Then
+            ' A folder is walked recursively; every other entry is checked on its own.
+            If Directory.Exists(files(i)) Then
                 GetAllFiles(files(i))
             Else
                 Check_att(files(i))
@@ -822,6 +823,7 @@ Public Class Form_ConvSetting
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         jacketOpen.Visible = True
         JacketFile.Text = ""
+        If PictureBox.Image IsNot Nothing Then PictureBox.Image.Dispose()
         PictureBox.Image = Nothing
         ' Restores the designer bounds so the next image is fitted from the same frame.
         PictureBox.SetBounds(340, 9, 100, 100)

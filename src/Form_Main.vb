@@ -24,6 +24,10 @@ Public Class Form_Main
     ''' Set only by the exit button so that FormClosing skips the busy check.
     ''' </summary>
     Dim CloseFalse As Boolean
+    ''' <summary>
+    ''' Held for the life of the form, so that no other start can own it.
+    ''' </summary>
+    Dim mt As Threading.Mutex
 
     ''' <summary>
     ''' Waits st milliseconds while still handling window messages, sleeping 10 ms between checks.
@@ -307,9 +311,10 @@ Public Class Form_Main
         'MKAファイルから添付ファイルを分離
         Attachment = ""
         For AttachNo2 = 1 To AttachNo
-            ' Each entry is the UID value, a colon and the quoted target path. The name goes
-            ' through AttachmentFileName so it stays a single file name inside OutputFolder.
-            Attachment = Attachment & AttachmentID(AttachNo2) & ":""" & OutputFolder & AttachmentFileName(AttachmentNo(AttachNo2)) & """" & Space(1)
+            ' Each entry is the attachment's number, counted from 1 in the mkvinfo order, a colon
+            ' and the quoted target path. The name goes through AttachmentFileName so it stays a
+            ' single file name inside OutputFolder.
+            Attachment = Attachment & AttachNo2 & ":""" & OutputFolder & AttachmentFileName(AttachmentNo(AttachNo2)) & """" & Space(1)
         Next
 
         'MKAファイルから添付ファイルを分離(Matroska形式)
@@ -781,11 +786,12 @@ Public Class Form_Main
                 TextBox1.Text = Val(TextBox1.Text) + 1
                 fi2 = New System.IO.FileInfo(Output)
                 If System.IO.File.Exists(Output) = True Then
-                    ' The bar follows the growing output file only while it stays below the
-                    ' maximum.
+                    ' The bar follows the growing output file and stops at the maximum.
                     If fi2.Length < ProgressBar.Maximum Then
                         ProgressBar.Value = fi2.Length
                         Label3.Text = (Int((fi2.Length / ProgressBar.Maximum) * 100)) & "%"
+                    Else
+                        ProgressBar.Value = ProgressBar.Maximum
                     End If
                 End If
 
@@ -1181,10 +1187,13 @@ R000:
                                                             Label1.Text = ""
 
                                                             ' After the last mismatch the re-encoded internal
-                                                            ' file is removed only if it is a separate file from
-                                                            ' s(2). The MKA output itself stays.
-                                                            If s(2) <> s(3) Then
+                                                            ' file is removed, or, when SingleConv only moved
+                                                            ' s(2) there, renamed back. The MKA output itself
+                                                            ' stays.
+                                                            If InternalFileExt <> OutputFileExt4 Then
                                                                 System.IO.File.Delete(s(3))
+                                                            Else
+                                                                Rename(s(3), s(2))
                                                             End If
                                                             If System.IO.File.Exists(Path & "OriginalCue.cue") = True Then
                                                                 System.IO.File.Delete(Path & "OriginalCue.cue")
@@ -1210,7 +1219,7 @@ R000:
                             ' When the extensions match, SingleConv moved s(2) to s(3) by
                             ' renaming, so the file is renamed back here. Otherwise s(3) is a
                             ' separate encode that was only needed inside the MKA.
-                            If System.IO.Path.GetExtension(s(2)) <> System.IO.Path.GetExtension(s(3)) Then
+                            If InternalFileExt <> OutputFileExt4 Then
                                 'MKA復元指定ファイルの削除
                                 System.IO.File.Delete(s(3))
                             Else
@@ -1466,14 +1475,19 @@ R100:
     End Function
 
     ''' <summary>
-    ''' FreeSpace of a Win32_LogicalDisk instance is in bytes. Drive must be a device ID like "C:".
+    ''' FreeSpace of a Win32_LogicalDisk instance is in bytes. Drive must be a device ID like "C:";
+    ''' any other, such as the "\\" of a network share, cannot be asked, and its space is not checked.
     ''' </summary>
     Private Function FreeDisk(ByVal Drive As String) As Double
 
         'WindowsのWMIを使う
         Dim MyQuery As ManagementObject
-        MyQuery = New ManagementObject("Win32_LogicalDisk=""" + Drive + """")
-        FreeDisk = System.Convert.ToInt64(MyQuery.Properties("FreeSpace").Value.ToString())
+        Try
+            MyQuery = New ManagementObject("Win32_LogicalDisk=""" + Drive + """")
+            FreeDisk = System.Convert.ToInt64(MyQuery.Properties("FreeSpace").Value.ToString())
+        Catch ex As Exception
+            FreeDisk = Double.MaxValue
+        End Try
 
     End Function
 
@@ -1527,7 +1541,7 @@ R100:
             ' would give ".mka" and ".tta".
             OutputExt = "." & Replace(Strings.Left(FConvSetting.OutputConv.SelectedItem, 4), " ", "")
             ' Despite the name, this is the full output file path.
-            OutputFolder = FConvSetting.OutputFolder.Text & Replace(System.IO.Path.GetFileName(FConvSetting.Input.Text), InputFileExt, "(%F)" & OutputExt)
+            OutputFolder = FConvSetting.OutputFolder.Text & Replace(System.IO.Path.GetFileName(FConvSetting.Input.Text), InputFileExt, "(%F)" & OutputExt, 1, -1, CompareMethod.Text)
 
             'CUE変換時のファイル名
             Select Case InputFileExt
@@ -1605,7 +1619,7 @@ R100:
 
     Private Sub Form_Main_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Mutexクラスの作成（プロセス名を使う）
-        Dim mt As Threading.Mutex = New Threading.Mutex(False, Process.GetCurrentProcess.ProcessName)
+        mt = New Threading.Mutex(False, Process.GetCurrentProcess.ProcessName)
         ' Mutexの所有権を要求する
         If mt.WaitOne(0, False) = False Then
             'すでに起動していると判断する 
@@ -1691,7 +1705,7 @@ R100:
 
                 InputFileExt = LCase(System.IO.Path.GetExtension(FConvSetting.Input.Text))
                 OutputExt = "." & Replace(Strings.Left(FConvSetting.OutputConv.SelectedItem, 4), " ", "")
-                OutputFolder = FConvSetting.OutputFolder.Text & Replace(System.IO.Path.GetFileName(FConvSetting.Input.Text), InputFileExt, "(%F)" & OutputExt)
+                OutputFolder = FConvSetting.OutputFolder.Text & Replace(System.IO.Path.GetFileName(FConvSetting.Input.Text), InputFileExt, "(%F)" & OutputExt, 1, -1, CompareMethod.Text)
                 'CUE変換時のファイル名
                 Select Case InputFileExt
                     Case ".cue"

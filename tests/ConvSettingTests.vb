@@ -31,6 +31,9 @@ Public Class ConvSettingTests
                        Assert.Equal(1, main.ConvList.Items.Count)
                        Assert.Equal(wav, MKAConv.My.Settings.PrevFileOpen)
                        Assert.Equal("tta ", MKAConv.My.Settings.PrevConvFormat1)
+
+                       OpenFile(main, Ui.WriteFile(Folder, "LOUD.WAV", "RIFF"), Sub(d) d.Btn_OK.PerformClick())
+                       Assert.Equal("LOUD.tta", DirectCast(main.ConvList.Items(1), DictionaryEntry).Key)
                    End Using
                End Sub)
     End Sub
@@ -215,7 +218,8 @@ Public Class ConvSettingTests
     Public Sub Attachments_RefuseFullWidthNamesHugeAndUnsupportedFiles_DeleteAndClear()
         Ui.Run(Sub()
                    Dim sheet As String = Cue("album.cue", "FILE ""x.wav"" WAVE")
-                   Dim dropped As String = Directory.CreateDirectory(Path.Combine(Folder, "extras")).FullName
+                   Dim dropped As String = Directory.CreateDirectory(Path.Combine(Folder, "extras.1")).FullName
+                   Dim bare As String = Ui.WriteFile(Folder, "notes", "n")
                    Dim a As String = Ui.WriteFile(Folder, "a.txt", "a")
                    Dim b As String = Ui.WriteFile(Folder, "b.log", "b")
                    Ui.WriteFile(dropped, "c.pdf", "c")
@@ -228,8 +232,9 @@ Public Class ConvSettingTests
                    Using main As New Form_Main
                        main.Show()
                        OpenFile(main, sheet, Sub(d)
-                                                 Dim texts = Ui.Messages(DialogResult.OK, Sub() Ui.Drop(d.Att_List, a, b, dropped, huge))
-                                                 Assert.Equal(3, texts.Count)
+                                                 Dim texts = Ui.Messages(DialogResult.OK, Sub() Ui.Drop(d.Att_List, a, b, dropped, huge, bare))
+                                                 Assert.Equal(4, texts.Count)
+                                                 Assert.Contains(bare & vbCrLf & "対応していないファイルです。", texts)
                                                  Assert.Contains(texts, Function(t) t.EndsWith("歌詞.txt" & vbCrLf & "全角文字が含まれています。文字化けの可能性があるのでリネーム後添付してください。"))
                                                  Assert.Contains(texts, Function(t) t.EndsWith("e.xyz" & vbCrLf & "対応していないファイルです。"))
                                                  Assert.Contains(huge & vbCrLf & "容量オーバーです。", texts)

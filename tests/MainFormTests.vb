@@ -91,6 +91,40 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub Convert_CueToMkaPastTheChecks_GivesTheSourceAudioItsNameBack()
+        Ui.Run(Sub()
+                   Dim tools As String = Path.Combine(Application.StartupPath, "bin")
+                   Dim folders = {"MKVToolnix", "WV", "FLAC", "MAC", "TTA", "TAK"}
+                   Dim comSpec As String = Environment.GetEnvironmentVariable("ComSpec")
+                   Dim audio As String = Ui.WriteFile(Folder, "x.FLAC", "audio")
+                   Dim sheet As String = Cue("album.cue", "FILE ""x.FLAC"" WAVE", "  TRACK 01 AUDIO")
+                   For Each tool In Split("MKVToolnix/mkvmerge.exe MKVToolnix/mkvinfo.exe MKVToolnix/mkvextract.exe WV/wvunpack.exe WV/wavpack.exe FLAC/flac.exe MAC/MAC.exe TTA/ttaenc.exe TAK/Takc.exe")
+                       Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(tools, tool)))
+                       Ui.WriteFile(tools, tool, "")
+                   Next
+                   ' Each tool step starts and ends at once; the free space cannot be read under Mono.
+                   Environment.SetEnvironmentVariable("ComSpec", "/bin/true")
+                   Try
+                       Using main As New Form_Main
+                           main.Show()
+                           Assert.True(Ui.Dialog(Of Form_ConvSetting)(Sub(d) d.Btn_OK.PerformClick(), Sub() Ui.CallHidden(main, "FileOpen", sheet)))
+                           main.Btn_Convert.PerformClick()
+                           Assert.Equal("audio", IO.File.ReadAllText(audio))
+                           Assert.False(IO.File.Exists(Path.Combine(Folder, "album.flac")))
+                           Assert.Equal("ERROR:不明なエラーが発生しました。", main.Status.Text)
+                           Assert.True(main.Btn_Convert.Enabled And main.ConvList.Enabled)
+                       End Using
+                   Finally
+                       Environment.SetEnvironmentVariable("ComSpec", comSpec)
+                       For Each name In folders
+                           Directory.Delete(Path.Combine(tools, name), True)
+                       Next
+                       If Not Directory.EnumerateFileSystemEntries(tools).Any() Then Directory.Delete(tools)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Convert_WithTwoEntriesOfOneOutput_AsksAndCancelStops()
         Ui.Run(Sub()
                    Using main As New Form_Main
