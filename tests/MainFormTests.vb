@@ -94,11 +94,11 @@ Public Class MainFormTests
     Public Sub Convert_CueToMkaPastTheChecks_GivesTheSourceAudioItsNameBack()
         Ui.Run(Sub()
                    Dim tools As String = Path.Combine(Application.StartupPath, "bin")
-                   Dim folders = {"MKVToolnix", "WV", "FLAC", "MAC", "TTA", "TAK"}
+                   Dim toolFiles = Split("MKVToolnix/mkvmerge.exe MKVToolnix/mkvinfo.exe MKVToolnix/mkvextract.exe WV/wvunpack.exe WV/wavpack.exe FLAC/flac.exe MAC/MAC.exe TTA/ttaenc.exe TAK/Takc.exe")
                    Dim comSpec As String = Environment.GetEnvironmentVariable("ComSpec")
                    Dim audio As String = Ui.WriteFile(Folder, "x.FLAC", "audio")
                    Dim sheet As String = Cue("album.cue", "FILE ""x.FLAC"" WAVE", "  TRACK 01 AUDIO")
-                   For Each tool In Split("MKVToolnix/mkvmerge.exe MKVToolnix/mkvinfo.exe MKVToolnix/mkvextract.exe WV/wvunpack.exe WV/wavpack.exe FLAC/flac.exe MAC/MAC.exe TTA/ttaenc.exe TAK/Takc.exe")
+                   For Each tool In toolFiles
                        Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(tools, tool)))
                        Ui.WriteFile(tools, tool, "")
                    Next
@@ -116,7 +116,7 @@ Public Class MainFormTests
                        End Using
                    Finally
                        Environment.SetEnvironmentVariable("ComSpec", comSpec)
-                       For Each name In folders
+                       For Each name In toolFiles.Select(Function(t) Split(t, "/")(0)).Distinct()
                            Directory.Delete(Path.Combine(tools, name), True)
                        Next
                        If Not Directory.EnumerateFileSystemEntries(tools).Any() Then Directory.Delete(tools)
