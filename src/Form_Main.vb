@@ -163,8 +163,6 @@ Public Class Form_Main
         StatusView("MKAファイルに変換しています")
         Dim sr1 As StreamReader
         Dim sw As StreamWriter
-        Dim strLine As String
-        Dim strDate As String
         Dim ChapterFile As String
         Dim JacketMKA As String
         Dim AttMKA As String
@@ -233,12 +231,10 @@ Public Class Form_Main
         Dim Attachment As String
         Dim AttachmentNo() As String
         Dim AttachmentID() As String
-        Dim NowAttach As String
         Dim AttachNo As Integer
         Dim AttachNo2 As Integer
 
         Dim InternalFileExt As String
-        Dim InternalFileExt2 As String
         Dim sr As StreamReader
         Dim srcue As StreamReader
         Dim swcue As StreamWriter
@@ -248,19 +244,13 @@ Public Class Form_Main
         Me.DOSCmd("""" & Path & "bin\MKVToolnix\mkvinfo.exe""" & Space(1) & """" & Input & """", "NoProg", "NoProg", "NoProg")
 
         Dim ChapterFile As String
-        Dim InternalFile As String
         Dim CueFile As String
         Dim CueContents As String
         Dim CueTitle As String
         Dim CuePerformer As String
-        Dim CueStartTrNoLine As Integer
-        Dim CueEndTrNoLine As Integer
-        Dim CueTrackCount As Integer
         Dim CueTrack As String
         Dim CmpPoint As Integer
         Dim CmpPoint2 As Integer
-        Dim CmpPoint3 As Integer
-        Dim CmpPoint4 As Integer
         Dim CueTr As Integer
         Dim CueTr2 As Integer
 
@@ -893,25 +883,17 @@ R001:
             End If
         Next
 
-        Dim ConvCount As Integer
         Dim Conv As DictionaryEntry
-        Dim ExecF As Boolean
-        Dim l As Integer
         Dim s() As String
         Dim InputFileExt As String
         Dim InputFileName As String
         Dim OutputFileExt As String
         Dim OutputFolder As String
         Dim InternalFileExt As String
-        Dim JacketFileName As String
-        Dim JacketFileExt As String
         Dim Attachment() As String
         Dim c As Integer
         Dim OutputFileExt4 As String
         Dim InternalFileName As String
-        Dim JacketFile As String
-        Dim JacketTitle As String
-        Dim JacketArtist As String
         Dim AttachFile As String
         Dim AttachNo As Integer
         Dim AttachNo2 As Integer
@@ -1279,10 +1261,6 @@ R000:
                             ''''''''''''''''''''''''''''''''''''''''''''
                             Dim InternalFileExt2 As String
 
-                            Dim JacketFile2 As String
-                            Dim JacketFileExt2 As String
-                            Dim FileExt2 As String
-                            Dim FileExt3 As String
                             Dim AttachFile2() As String
                             Dim AttachFileNo2 As Integer
 
@@ -1459,7 +1437,6 @@ R100:
         End If
 
         Dim CompF1 As String
-        Dim CompF2 As String
 
         StatusView("ファイル比較中・・・")
         Rename(File1, FilePath1 & "CompareFile1")
@@ -1520,15 +1497,12 @@ R100:
     ''' </summary>
     Private Sub FileOpen(ByVal nFileName As String)
         Dim FConvSetting As New Form_ConvSetting
-        Dim AttachTemp As String
-        Dim n As Integer
         Dim InputFileExt As String
         Dim OutputFolder As String
         Dim OutputFileName As String
         Dim OutputExt As String
         Dim OutputFileExt As String
         Dim OutputFileName2 As String
-        Dim OutputFileExt2 As String
         Dim AttachAllTemp As String
         Dim AttachAllNo As Integer
 
@@ -1680,21 +1654,17 @@ R100:
     Private Sub Btn_Edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Edit.Click
         Dim ConvListTmp As DictionaryEntry
         ConvListTmp = ConvList.SelectedItem
-        Dim ConvInfo As DictionaryEntry
         Dim ConvInfi As Integer
         ConvInfi = ConvList.SelectedIndex
 
         If ConvListTmp.Value <> "" Then
             Dim FConvSetting As New Form_ConvSetting
-            Dim AttachTemp As String
-            Dim n As Integer
             Dim InputFileExt As String
             Dim OutputFolder As String
             Dim OutputFileName As String
             Dim OutputExt As String
             Dim OutputFileExt As String
             Dim OutputFileName2 As String
-            Dim OutputFileExt2 As String
             Dim AttachAllTemp As String
             Dim AttachAllNo As Integer
 
