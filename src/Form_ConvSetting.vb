@@ -135,7 +135,7 @@ Public Class Form_ConvSetting
             ' empty.
             If Not AllInputFiles(5) = "" Then
                 If Not System.IO.File.Exists(AllInputFiles(5)) Then
-                    Dim RET = MsgBox("画像ファイルが見つかりません。再度指定してください。", MsgBoxStyle.Critical, "ファイルが見つかりません")
+                    MsgBox("画像ファイルが見つかりません。再度指定してください。", MsgBoxStyle.Critical, "ファイルが見つかりません")
                     'はめ込んだ画像をを表示
                 Else
                     jacketOpen.Visible = False
@@ -661,7 +661,7 @@ Public Class Form_ConvSetting
     End Sub
 
     Private Sub Att_List_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Att_List.DragDrop
-        Dim files As String() = CType(e.Data.GetData("FileDrop", False), String())
+        Dim files As String() = CType(e.Data.GetData(DataFormats.FileDrop, False), String())
         Dim i As Integer
         For i = 0 To files.Length - 1
             ' A folder is walked recursively; every other entry is checked on its own.

@@ -913,7 +913,7 @@ R000:
 
         ProgressBar.Value = 0
         Label3.Text = "0%"
-        TextBox1.Text = Val("0")
+        TextBox1.Text = "0"
 
         'リスト数確認
         If ConvList.Items.Count = 0 Then
@@ -1436,13 +1436,10 @@ R100:
             FilePath2 = FilePath2 & "\"
         End If
 
-        Dim CompF1 As String
-
         StatusView("ファイル比較中・・・")
         Rename(File1, FilePath1 & "CompareFile1")
         Rename(File2, FilePath2 & "CompareFile2")
-        CompF1 = FilePath1 & "CompareFile1"
-        If GetFileCRC16(CompF1) = GetFileCRC16(FilePath2 & "CompareFile2") Then
+        If GetFileCRC16(FilePath1 & "CompareFile1") = GetFileCRC16(FilePath2 & "CompareFile2") Then
             Compare = True
         Else
             Compare = False
