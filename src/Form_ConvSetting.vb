@@ -8,7 +8,7 @@ Public Class Form_ConvSetting
         Return ShowDialog(Owner)
     End Function
 
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_OK.Click
+    Private Sub Btn_OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_OK.Click
         ' A .cue input saves to PrevConvFormat2 and every other input, .mka included, to
         ' PrevConvFormat1; Load reads them back the same way.
         If LCase(Path.GetExtension(Input.Text)) <> ".cue" Then
@@ -35,7 +35,7 @@ Public Class Form_ConvSetting
         Me.Close()
     End Sub
 
-    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Cancel.Click
+    Private Sub Btn_Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Cancel.Click
         Me.Close()
     End Sub
 
@@ -44,7 +44,7 @@ Public Class Form_ConvSetting
         Dim Previus_Format1 As String
         Dim Previus_Format2 As String
         Dim AllInputFiles As String() = Nothing
-        Dim CurrentFile As String = ""
+        Dim CurrentFolder As String = ""
         Dim CurrentOutPutFormat As String = ""
 
         'ドラッグ＆ドロップ許可
@@ -65,16 +65,16 @@ Public Class Form_ConvSetting
         If Microsoft.VisualBasic.Left(Input.Text, 8) = "editmode" Then
             EditFlg = True
             Dim Ext As String = LCase(Path.GetExtension(AllInputFiles(2)))
-            CurrentFile = Path.GetDirectoryName(AllInputFiles(2))
-            If Microsoft.VisualBasic.Right(CurrentFile, 1) <> "\" Then
-                CurrentFile = CurrentFile & "\"
+            CurrentFolder = Path.GetDirectoryName(AllInputFiles(2))
+            If Microsoft.VisualBasic.Right(CurrentFolder, 1) <> "\" Then
+                CurrentFolder = CurrentFolder & "\"
             End If
 
-            Dim Input_CurrentFile As String = LCase(Path.GetExtension(AllInputFiles(4)))
+            Dim InternalExt As String = LCase(Path.GetExtension(AllInputFiles(4)))
 
             ' Only a starting value; every listed extension replaces it with one of the padded
             ' item strings.
-            CurrentOutPutFormat = Replace(Ext, ".", "") & "(" & Replace(Input_CurrentFile, ".", "") & "+cue)"
+            CurrentOutPutFormat = Replace(Ext, ".", "") & "(" & Replace(InternalExt, ".", "") & "+cue)"
             ' Item strings are padded to four characters ("wv  ", "tta ") or spaced as in "flac+
             ' cue", and must equal the combo items exactly, spaces included, to be selected later.
             Select Case Ext
@@ -91,7 +91,7 @@ Public Class Form_ConvSetting
                 Case ".tak"
                     CurrentOutPutFormat = "tak "
                 Case ".cue"
-                    Select Case Input_CurrentFile
+                    Select Case InternalExt
                         Case ".wav"
                             CurrentOutPutFormat = "cue (wav + cue)"
                         Case ".tta"
@@ -107,7 +107,7 @@ Public Class Form_ConvSetting
                         Case Else
                     End Select
                 Case ".mka"
-                    Select Case Input_CurrentFile
+                    Select Case InternalExt
                         Case ".wav"
                             CurrentOutPutFormat = "mka (wav + cue)"
                         Case ".tta"
@@ -191,7 +191,7 @@ Public Class Form_ConvSetting
         End If
 
         If EditFlg = True Then
-            OutputFolder.Text = CurrentFile
+            OutputFolder.Text = CurrentFolder
         End If
 
         'ファイルのフォーマットを取得

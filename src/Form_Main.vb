@@ -126,13 +126,13 @@ Public Class Form_Main
         Dim sr As StreamReader
         Dim sw As StreamWriter
         Dim strLine As String
-        Dim strDate As String
+        Dim strData As String
         Dim inputFile As String
         Dim outputFile As String
 
         inputFile = System.IO.Path.GetFileName(IntInput)
         outputFile = System.IO.Path.GetFileName(IntOutput)
-        strDate = ""
+        strData = ""
         sr = New StreamReader(Input, System.Text.Encoding.Default)
 
         Do While sr.EndOfStream <> True
@@ -144,14 +144,14 @@ Public Class Form_Main
                 strLine = "FILE """ & outputFile & """" & Space(1) & "WAVE"
             End If
 
-            strDate = strDate & strLine & vbCrLf
+            strData = strData & strLine & vbCrLf
         Loop
         sr.Close()
 
         ' The input is fully read and closed before the output is opened, so Input and Output may
         ' be the same path.
         sw = New StreamWriter(Output, False, System.Text.Encoding.Default)
-        sw.Write(strDate)
+        sw.Write(strData)
         sw.Close()
     End Sub
 
@@ -229,7 +229,7 @@ Public Class Form_Main
     Private Function MKAExtract(ByVal Input As String, ByVal OutputFolder As String)
         StatusView("MKAファイルの情報を読み取っています")
         Dim Attachment As String
-        Dim AttachmentNo() As String
+        Dim AttachmentName() As String
         Dim AttachmentID() As String
         Dim AttachNo As Integer
         Dim AttachNo2 As Integer
@@ -243,7 +243,7 @@ Public Class Form_Main
         'MKAファイル解析（添付・トラック確認）
         Me.DOSCmd("""" & Path & "bin\MKVToolnix\mkvinfo.exe""" & Space(1) & """" & Input & """", "NoProg", "NoProg", "NoProg")
 
-        Dim ChapterFile As String
+        Dim CodecID As String
         Dim CueFile As String
         Dim CueContents As String
         Dim CueTitle As String
@@ -254,8 +254,8 @@ Public Class Form_Main
         Dim CueTr As Integer
         Dim CueTr2 As Integer
 
-        ChapterFile = ""
-        AttachmentNo = New String(1000) {}
+        CodecID = ""
+        AttachmentName = New String(1000) {}
         AttachmentID = New String(1000) {}
         AttachNo = 0
 
@@ -268,13 +268,13 @@ Public Class Form_Main
                 ' "|  + Codec ID: " is 15 characters, so Mid from 16 keeps only the value when the
                 ' label starts the line. If several tracks are listed, the last Codec ID line
                 ' wins.
-                ChapterFile = Mid(strLine, 16, Len(strLine))
+                CodecID = Mid(strLine, 16, Len(strLine))
             End If
             If InStr(strLine, "|  + File name: ", vbBinaryCompare) <> 0 Then
                 ' Attachment slots start at 1. Slot 0 is only reached by a File UID line that
                 ' comes before any File name line.
                 AttachNo = AttachNo + 1
-                AttachmentNo(AttachNo) = Mid(strLine, 17, Len(strLine))
+                AttachmentName(AttachNo) = Mid(strLine, 17, Len(strLine))
             End If
             If InStr(strLine, "|  + File UID: ", vbBinaryCompare) <> 0 Then
                 ' A UID is stored in the slot of the most recent File name line, so each name must
@@ -288,13 +288,13 @@ Public Class Form_Main
         InternalFileExt = ""
         ' The checks run in this order and the first substring match wins. An unmatched codec
         ' leaves the extension empty, so the track is extracted as a bare "Output" file.
-        If InStr(ChapterFile, "TTA", vbBinaryCompare) <> 0 Then
+        If InStr(CodecID, "TTA", vbBinaryCompare) <> 0 Then
             InternalFileExt = ".tta"
-        ElseIf InStr(ChapterFile, "FLAC", vbBinaryCompare) <> 0 Then
+        ElseIf InStr(CodecID, "FLAC", vbBinaryCompare) <> 0 Then
             InternalFileExt = ".flac"
-        ElseIf InStr(ChapterFile, "WAVPACK", vbBinaryCompare) <> 0 Then
+        ElseIf InStr(CodecID, "WAVPACK", vbBinaryCompare) <> 0 Then
             InternalFileExt = ".wv"
-        ElseIf InStr(ChapterFile, "WAVE", vbBinaryCompare) <> 0 Then
+        ElseIf InStr(CodecID, "WAVE", vbBinaryCompare) <> 0 Then
             InternalFileExt = ".wav"
         End If
 
@@ -304,7 +304,7 @@ Public Class Form_Main
             ' Each entry is the attachment's number, counted from 1 in the mkvinfo order, a colon
             ' and the quoted target path. The name goes through AttachmentFileName so it stays a
             ' single file name inside OutputFolder.
-            Attachment = Attachment & AttachNo2 & ":""" & OutputFolder & AttachmentFileName(AttachmentNo(AttachNo2)) & """" & Space(1)
+            Attachment = Attachment & AttachNo2 & ":""" & OutputFolder & AttachmentFileName(AttachmentName(AttachNo2)) & """" & Space(1)
         Next
 
         'MKAファイルから添付ファイルを分離(Matroska形式)
@@ -734,7 +734,7 @@ Public Class Form_Main
         Dim DosProcessInfo As ProcessStartInfo
         Dim fi As System.IO.FileInfo
         Dim fi2 As System.IO.FileInfo
-        Dim ProgFlag As Double
+        Dim ProgFactor As Double
         Dim EncMode As Double
         Dim DecMode As Double
         ' The bar maximum is the input size times the mode factor. For a 200,000,000-byte input,
@@ -758,17 +758,17 @@ Public Class Form_Main
         'プログレスバーアクション
         If Input <> "NoProg" Then
             If Mode = "e" Then
-                ProgFlag = EncMode
+                ProgFactor = EncMode
             ElseIf Mode = "d" Then
-                ProgFlag = DecMode
+                ProgFactor = DecMode
             ElseIf Mode = "n" Then
-                ProgFlag = 1
+                ProgFactor = 1
             End If
 
             Label3.Text = "0%"
             ProgressBar.Value = 0
             fi = New System.IO.FileInfo(Input)
-            ProgressBar.Maximum = fi.Length * ProgFlag
+            ProgressBar.Maximum = fi.Length * ProgFactor
             Do While DosProcess.HasExited = False
                 sWaitTime(1000)
                 ' TextBox1 counts roughly one per second of tool run time; the completion message
@@ -794,7 +794,7 @@ Public Class Form_Main
             Loop
             ProgressBar.Enabled = True
             ' After exit the bar is forced to full, whatever the final output size.
-            ProgressBar.Value = fi.Length * ProgFlag
+            ProgressBar.Value = fi.Length * ProgFactor
             Label3.Text = "100%"
 
         Else
@@ -886,7 +886,7 @@ R001:
         Dim Conv As DictionaryEntry
         Dim s() As String
         Dim InputFileExt As String
-        Dim InputFileName As String
+        Dim OutputFileName As String
         Dim OutputFileExt As String
         Dim OutputFolder As String
         Dim InternalFileExt As String
@@ -929,7 +929,7 @@ R000:
         s = Split(Conv.Value, "|")
 
         InputFileExt = LCase(System.IO.Path.GetExtension(s(0)))
-        InputFileName = System.IO.Path.GetFileName(s(1))
+        OutputFileName = System.IO.Path.GetFileName(s(1))
         OutputFileExt = LCase(System.IO.Path.GetExtension(s(1)))
         OutputFolder = System.IO.Path.GetDirectoryName(s(1))
         If Strings.Right(OutputFolder, 1) <> "\" Then
@@ -1251,7 +1251,7 @@ R000:
                             ' The restored sheet still points at "Output" plus the extension. It
                             ' is rewritten to the internal file name and saved under the output's
                             ' name.
-                            CueRewrite(Path & "MKAChapter2", OutputFolder & InputFileName, OutputFolder & "Output" & InternalFileExt2, OutputFolder & InternalFileName)
+                            CueRewrite(Path & "MKAChapter2", OutputFolder & OutputFileName, OutputFolder & "Output" & InternalFileExt2, OutputFolder & InternalFileName)
 
                             System.IO.File.Delete(Path & "MKAChapter2")
 
@@ -1278,7 +1278,7 @@ R000:
 
                             ' Replace changes every ".mka" in the name, case-sensitive, to form
                             ' the rebuilt sheet's name.
-                            CueRewrite(Path & "MKAChapter2", OutputFolder & "ReEnc\" & Replace(InputFileName, ".mka", ".cue"), OutputFolder & "ReEnc\" & "Output" & InternalFileExt2, OutputFolder & "ReEnc\" & InternalFileName)
+                            CueRewrite(Path & "MKAChapter2", OutputFolder & "ReEnc\" & Replace(OutputFileName, ".mka", ".cue"), OutputFolder & "ReEnc\" & "Output" & InternalFileExt2, OutputFolder & "ReEnc\" & InternalFileName)
 
                             System.IO.File.Delete(Path & "MKAChapter2")
 
@@ -1289,7 +1289,7 @@ R000:
                             ' converted track is re-attached, including the extracted cover.
                             For Each AttachFile In System.IO.Directory.GetFiles(OutputFolder & "ReEnc\")
 
-                                If OutputFolder & "ReEnc\" & Replace(InputFileName, ".mka", ".cue") <> OutputFolder & "ReEnc\" & System.IO.Path.GetFileName(AttachFile) And OutputFolder & "ReEnc\" & InternalFileName <> OutputFolder & "ReEnc\" & System.IO.Path.GetFileName(AttachFile) Then
+                                If OutputFolder & "ReEnc\" & Replace(OutputFileName, ".mka", ".cue") <> OutputFolder & "ReEnc\" & System.IO.Path.GetFileName(AttachFile) And OutputFolder & "ReEnc\" & InternalFileName <> OutputFolder & "ReEnc\" & System.IO.Path.GetFileName(AttachFile) Then
                                     AttachFile2(AttachFileNo2) = OutputFolder & "ReEnc\" & System.IO.Path.GetFileName(AttachFile)
 
                                     AttachFileNo2 = AttachFileNo2 + 1
@@ -1301,13 +1301,13 @@ R000:
                             End If
 
                             If My.Settings.Cue2FileName = True Then
-                                Dim asdf As String
-                                asdf = Mod_CueRead.Cue2Output(OutputFolder & "ReEnc\" & Replace(InputFileName, ".mka", ".cue"))
+                                Dim CueOutputName As String
+                                CueOutputName = Mod_CueRead.Cue2Output(OutputFolder & "ReEnc\" & Replace(OutputFileName, ".mka", ".cue"))
                                 ' The cover travels among the attachments, so no separate cover is
                                 ' passed.
-                                MKAMerge(OutputFolder & "ReEnc\" & Replace(InputFileName, ".mka", ".cue"), OutputFolder & asdf & ".mka", OutputFolder & "ReEnc\" & InternalFileName, "", AttachFile2, "")
+                                MKAMerge(OutputFolder & "ReEnc\" & Replace(OutputFileName, ".mka", ".cue"), OutputFolder & CueOutputName & ".mka", OutputFolder & "ReEnc\" & InternalFileName, "", AttachFile2, "")
                             Else
-                                MKAMerge(OutputFolder & "ReEnc\" & Replace(InputFileName, ".mka", ".cue"), OutputFolder & InputFileName, OutputFolder & "ReEnc\" & InternalFileName, "", AttachFile2, "")
+                                MKAMerge(OutputFolder & "ReEnc\" & Replace(OutputFileName, ".mka", ".cue"), OutputFolder & OutputFileName, OutputFolder & "ReEnc\" & InternalFileName, "", AttachFile2, "")
                             End If
 
                             System.IO.Directory.Delete(OutputFolder & "ReEnc\", True)
@@ -1495,7 +1495,7 @@ R100:
     Private Sub FileOpen(ByVal nFileName As String)
         Dim FConvSetting As New Form_ConvSetting
         Dim InputFileExt As String
-        Dim OutputFolder As String
+        Dim OutputFile As String
         Dim OutputFileName As String
         Dim OutputExt As String
         Dim OutputFileExt As String
@@ -1511,43 +1511,42 @@ R100:
             ' internal one in characters 6 to 9, spaces removed. For example, a text "mka  tta"
             ' would give ".mka" and ".tta".
             OutputExt = "." & Replace(Strings.Left(FConvSetting.OutputConv.SelectedItem, 4), " ", "")
-            ' Despite the name, this is the full output file path.
-            OutputFolder = FConvSetting.OutputFolder.Text & Replace(System.IO.Path.GetFileName(FConvSetting.Input.Text), InputFileExt, "(%F)" & OutputExt, 1, -1, CompareMethod.Text)
+            OutputFile = FConvSetting.OutputFolder.Text & Replace(System.IO.Path.GetFileName(FConvSetting.Input.Text), InputFileExt, "(%F)" & OutputExt, 1, -1, CompareMethod.Text)
 
             'CUE変換時のファイル名
             Select Case InputFileExt
                 Case ".cue"
                     If My.Settings.Cue2FileName = True Then
                         'Cue2ファイル名
-                        OutputFolder = My.Settings.Cue2FileNameFormat
-                        OutputFolder = Replace(OutputFolder, "%A", FConvSetting.Artist.Text)
-                        OutputFolder = Replace(OutputFolder, "%T", FConvSetting.Title.Text)
-                        OutputFolder = Replace(OutputFolder, "%F", Replace(Mid(FConvSetting.OutputConv.SelectedItem, 6, 9), " ", ""))
+                        OutputFile = My.Settings.Cue2FileNameFormat
+                        OutputFile = Replace(OutputFile, "%A", FConvSetting.Artist.Text)
+                        OutputFile = Replace(OutputFile, "%T", FConvSetting.Title.Text)
+                        OutputFile = Replace(OutputFile, "%F", Replace(Mid(FConvSetting.OutputConv.SelectedItem, 6, 9), " ", ""))
 
 
                         ' Artist and title come from the sheet. Characters not allowed in Windows
                         ' file names become full-width lookalikes so they cannot create subfolders
                         ' or invalid names. This also applies to such characters in the format
                         ' string itself.
-                        OutputFolder = Replace(OutputFolder, "\", "￥")
-                        OutputFolder = Replace(OutputFolder, "/", "／")
-                        OutputFolder = Replace(OutputFolder, ":", "：")
-                        OutputFolder = Replace(OutputFolder, "*", "＊")
-                        OutputFolder = Replace(OutputFolder, "?", "？")
-                        OutputFolder = Replace(OutputFolder, "<", "＜")
-                        OutputFolder = Replace(OutputFolder, ">", "＞")
-                        OutputFolder = Replace(OutputFolder, "|", "｜")
-                        OutputFolder = FConvSetting.OutputFolder.Text & OutputFolder & OutputExt
+                        OutputFile = Replace(OutputFile, "\", "￥")
+                        OutputFile = Replace(OutputFile, "/", "／")
+                        OutputFile = Replace(OutputFile, ":", "：")
+                        OutputFile = Replace(OutputFile, "*", "＊")
+                        OutputFile = Replace(OutputFile, "?", "？")
+                        OutputFile = Replace(OutputFile, "<", "＜")
+                        OutputFile = Replace(OutputFile, ">", "＞")
+                        OutputFile = Replace(OutputFile, "|", "｜")
+                        OutputFile = FConvSetting.OutputFolder.Text & OutputFile & OutputExt
 
                     Else
                         'Cue2バージョン
-                        OutputFolder = Replace(OutputFolder, "(%F)", "")
+                        OutputFile = Replace(OutputFile, "(%F)", "")
                     End If
                 Case Else
-                    OutputFolder = Replace(OutputFolder, "(%F)", "")
+                    OutputFile = Replace(OutputFile, "(%F)", "")
             End Select
 
-            OutputFileName = System.IO.Path.GetFileNameWithoutExtension(OutputFolder)
+            OutputFileName = System.IO.Path.GetFileNameWithoutExtension(OutputFile)
             OutputFileExt = "." & Replace(Mid(FConvSetting.OutputConv.SelectedItem, 6, 4), " ", "")
 
             ' The converted internal file goes to the output folder, with the output's base name
@@ -1566,7 +1565,7 @@ R100:
             End If
 
 
-            ConvList.Items.Add(New DictionaryEntry(System.IO.Path.GetFileName(OutputFolder), FConvSetting.Input.Text & "|" & OutputFolder & "|" & FConvSetting.InternalFile.Text & "|" & OutputFileName2 & "|" & FConvSetting.JacketFile.Text & "|" & FConvSetting.Title.Text & "|" & FConvSetting.Artist.Text & "|" & AttachAllTemp))
+            ConvList.Items.Add(New DictionaryEntry(System.IO.Path.GetFileName(OutputFile), FConvSetting.Input.Text & "|" & OutputFile & "|" & FConvSetting.InternalFile.Text & "|" & OutputFileName2 & "|" & FConvSetting.JacketFile.Text & "|" & FConvSetting.Title.Text & "|" & FConvSetting.Artist.Text & "|" & AttachAllTemp))
 
 
         End If
@@ -1651,13 +1650,13 @@ R100:
     Private Sub Btn_Edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Edit.Click
         Dim ConvListTmp As DictionaryEntry
         ConvListTmp = ConvList.SelectedItem
-        Dim ConvInfi As Integer
-        ConvInfi = ConvList.SelectedIndex
+        Dim ConvIndex As Integer
+        ConvIndex = ConvList.SelectedIndex
 
         If ConvListTmp.Value <> "" Then
             Dim FConvSetting As New Form_ConvSetting
             Dim InputFileExt As String
-            Dim OutputFolder As String
+            Dim OutputFile As String
             Dim OutputFileName As String
             Dim OutputExt As String
             Dim OutputFileExt As String
@@ -1672,37 +1671,37 @@ R100:
 
                 InputFileExt = LCase(System.IO.Path.GetExtension(FConvSetting.Input.Text))
                 OutputExt = "." & Replace(Strings.Left(FConvSetting.OutputConv.SelectedItem, 4), " ", "")
-                OutputFolder = FConvSetting.OutputFolder.Text & Replace(System.IO.Path.GetFileName(FConvSetting.Input.Text), InputFileExt, "(%F)" & OutputExt, 1, -1, CompareMethod.Text)
+                OutputFile = FConvSetting.OutputFolder.Text & Replace(System.IO.Path.GetFileName(FConvSetting.Input.Text), InputFileExt, "(%F)" & OutputExt, 1, -1, CompareMethod.Text)
                 'CUE変換時のファイル名
                 Select Case InputFileExt
                     Case ".cue"
                         If My.Settings.Cue2FileName = True Then
                             'Cue2ファイル名
-                            OutputFolder = My.Settings.Cue2FileNameFormat
-                            OutputFolder = Replace(OutputFolder, "%A", FConvSetting.Artist.Text)
-                            OutputFolder = Replace(OutputFolder, "%T", FConvSetting.Title.Text)
-                            OutputFolder = Replace(OutputFolder, "%F", Replace(Mid(FConvSetting.OutputConv.SelectedItem, 6, 9), " ", ""))
+                            OutputFile = My.Settings.Cue2FileNameFormat
+                            OutputFile = Replace(OutputFile, "%A", FConvSetting.Artist.Text)
+                            OutputFile = Replace(OutputFile, "%T", FConvSetting.Title.Text)
+                            OutputFile = Replace(OutputFile, "%F", Replace(Mid(FConvSetting.OutputConv.SelectedItem, 6, 9), " ", ""))
 
 
-                            OutputFolder = Replace(OutputFolder, "\", "￥")
-                            OutputFolder = Replace(OutputFolder, "/", "／")
-                            OutputFolder = Replace(OutputFolder, ":", "：")
-                            OutputFolder = Replace(OutputFolder, "*", "＊")
-                            OutputFolder = Replace(OutputFolder, "?", "？")
-                            OutputFolder = Replace(OutputFolder, "<", "＜")
-                            OutputFolder = Replace(OutputFolder, ">", "＞")
-                            OutputFolder = Replace(OutputFolder, "|", "｜")
-                            OutputFolder = FConvSetting.OutputFolder.Text & OutputFolder & OutputExt
+                            OutputFile = Replace(OutputFile, "\", "￥")
+                            OutputFile = Replace(OutputFile, "/", "／")
+                            OutputFile = Replace(OutputFile, ":", "：")
+                            OutputFile = Replace(OutputFile, "*", "＊")
+                            OutputFile = Replace(OutputFile, "?", "？")
+                            OutputFile = Replace(OutputFile, "<", "＜")
+                            OutputFile = Replace(OutputFile, ">", "＞")
+                            OutputFile = Replace(OutputFile, "|", "｜")
+                            OutputFile = FConvSetting.OutputFolder.Text & OutputFile & OutputExt
 
                         Else
                             'Cue2バージョン
-                            OutputFolder = Replace(OutputFolder, "(%F)", "")
+                            OutputFile = Replace(OutputFile, "(%F)", "")
                         End If
                     Case Else
-                        OutputFolder = Replace(OutputFolder, "(%F)", "")
+                        OutputFile = Replace(OutputFile, "(%F)", "")
                 End Select
 
-                OutputFileName = System.IO.Path.GetFileNameWithoutExtension(OutputFolder)
+                OutputFileName = System.IO.Path.GetFileNameWithoutExtension(OutputFile)
                 OutputFileExt = "." & Replace(Mid(FConvSetting.OutputConv.SelectedItem, 6, 4), " ", "")
 
                 OutputFileName2 = FConvSetting.OutputFolder.Text & OutputFileName & OutputFileExt
@@ -1715,7 +1714,7 @@ R100:
                     AttachAllTemp = Strings.Left(AttachAllTemp, Len(AttachAllTemp) - 1)
                 End If
 
-                ConvList.Items(ConvInfi) = New DictionaryEntry(System.IO.Path.GetFileName(OutputFolder), FConvSetting.Input.Text & "|" & OutputFolder & "|" & FConvSetting.InternalFile.Text & "|" & OutputFileName2 & "|" & FConvSetting.JacketFile.Text & "|" & FConvSetting.Title.Text & "|" & FConvSetting.Artist.Text & "|" & AttachAllTemp)
+                ConvList.Items(ConvIndex) = New DictionaryEntry(System.IO.Path.GetFileName(OutputFile), FConvSetting.Input.Text & "|" & OutputFile & "|" & FConvSetting.InternalFile.Text & "|" & OutputFileName2 & "|" & FConvSetting.JacketFile.Text & "|" & FConvSetting.Title.Text & "|" & FConvSetting.Artist.Text & "|" & AttachAllTemp)
 
             End If
         End If
