@@ -29,6 +29,8 @@ Public Class ConvSettingTests
 
                        OpenFile(main, wav, Sub(d) d.Btn_Cancel.PerformClick())
                        Assert.Equal(1, main.ConvList.Items.Count)
+                       MKAConv.My.Settings.Save()
+                       MKAConv.My.Settings.Reload()
                        Assert.Equal(wav, MKAConv.My.Settings.PrevFileOpen)
                        Assert.Equal("tta ", MKAConv.My.Settings.PrevConvFormat1)
 
